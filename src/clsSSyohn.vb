@@ -1,0 +1,7 @@
+Imports System.Data.OracleClient
+
+''' <summary>The form only hands this object the shared connection and the common routines.</summary>
+Public Class clsSSyohn
+    Public mcnnMate As OracleConnection
+    Public mobjcommDB As clsCommDB
+End Class

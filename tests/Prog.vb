@@ -1,0 +1,125 @@
+Imports System.Diagnostics
+Imports MySqlConnector
+
+''' <summary>
+''' Runs the built program as a user does (mono MT0556.exe under Xvfb, keys sent with xdotool) and
+''' reads and writes the test database.
+''' </summary>
+Public Module Prog
+
+    Public ReadOnly Dir As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly SettingsFile As String = Path.Combine(Dir, "INI", "初期設定.xml")
+    Public ReadOnly DefinitionFile As String = Path.Combine(Dir, "INI", "MT0556_売変差額在庫データ作成.xml")
+    Public ReadOnly LogFile As String = Path.Combine(Dir, "LOG", "MT0556.log")
+    Public ReadOnly Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+    Private Const C_CONN As String = "Server=localhost;Port=3306;Database=mt0556;User ID=mt0556;Password=mt0556"
+
+    Public Sub Sql(ByVal ParamArray strSQL() As String)
+        Using cnn As New MySqlConnection(C_CONN)
+            cnn.Open()
+            For Each strOne As String In strSQL
+                Using cmd As New MySqlCommand(strOne, cnn)
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    Public Function Rows(ByVal strSQL As String) As DataTable
+        Rows = New DataTable
+        Using cnn As New MySqlConnection(C_CONN), cmd As New MySqlCommand(strSQL, cnn)
+            cnn.Open()
+            Rows.Load(cmd.ExecuteReader())
+        End Using
+    End Function
+
+    Public Function Ymd(ByVal dtm As Date) As Integer
+        Return CInt(Format(dtm, "yyyyMMdd"))
+    End Function
+
+    ''' <summary>
+    ''' Empties the tables, sets the reason codes (SNAME 999/368), and puts the settings file back,
+    ''' with no screen definition file and no log.
+    ''' </summary>
+    Public Sub Reset(ByVal int格下 As Integer, ByVal int格上 As Integer)
+        For Each strTable As String In Split("TENPO TANRI ZAITZ SITZM URTZM IDOTZ BAIHN2 SYOHN SNAME")
+            Sql("DELETE FROM " & strTable)
+        Next
+        Sql("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1, VALUE2) VALUES (1, 999, 368, " & int格下 & ", " & int格上 & ")")
+        File.Copy(Path.Combine(Dir, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), SettingsFile, True)
+        File.Delete(DefinitionFile)
+        File.Delete(LogFile)
+    End Sub
+
+    ''' <summary>
+    ''' One item of a store: counted at the stocktaking date (ten days before), bought and sold after
+    ''' it, all at the old price; reserved at the new price (code intCd) from dtmStart, SYOHN at the
+    ''' new price.
+    ''' </summary>
+    Public Sub Item(ByVal intTenpo As Integer, ByVal lngJan As Long, ByVal intCount As Integer, ByVal intBought As Integer, ByVal intSold As Integer,
+                    ByVal intOld As Integer, ByVal intNew As Integer, ByVal dtmStart As Date, Optional ByVal intCd As Integer = 1)
+        Dim strKey As String = "1, " & intTenpo & ", " & lngJan & ", "
+        Sql("INSERT INTO TENPO (KAISYA, CD) VALUES (1, " & intTenpo & ")",
+            "INSERT INTO TANRI (KAISYA, CD, TAN_DATE) VALUES (1, " & intTenpo & ", " & Ymd(dtmStart.AddDays(-10)) & ")",
+            "INSERT INTO ZAITZ (KAISYA, TENPO, JAN, S_DATE, TAKOSU, TAUKEI, TAUKEIS) VALUES (" & strKey & Ymd(dtmStart.AddDays(-10)) & ", " & intCount & ", " & intCount * intOld & ", " & intCount * intOld & ")",
+            "INSERT INTO SITZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(dtmStart.AddDays(-5)) & ", 1, " & intBought & ", " & intBought * intOld & ", " & intBought * intOld & ")",
+            "INSERT INTO URTZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(dtmStart.AddDays(-3)) & ", 1, " & intSold & ", " & intSold * intOld & ", " & intSold * intOld & ")",
+            "INSERT INTO BAIHN2 (KAISYA, TENPO, JAN, CD, STRDATE, UKIN, UKINS) VALUES (" & strKey & intCd & ", " & Ymd(dtmStart) & ", " & intNew & ", " & intNew & ")",
+            "INSERT INTO SYOHN (KAISYA, TENPO, CD, UKIN, UKINS) VALUES (1, " & intTenpo & ", " & lngJan & ", " & intNew & ", " & intNew & ")")
+    End Sub
+
+    Public Function Log() As String
+        Return If(File.Exists(LogFile), File.ReadAllText(LogFile, Shift_JIS), "")
+    End Function
+
+    Public Function Start(ByVal strArgs As String) As Process
+        Dim psi As New ProcessStartInfo("mono", "MT0556.exe " & strArgs)
+        psi.WorkingDirectory = Dir
+        psi.UseShellExecute = False
+        Return Process.Start(psi)
+    End Function
+
+    Private Function Xdotool(ByVal strArgs As String) As String
+        Dim psi As New ProcessStartInfo("xdotool", strArgs)
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.RedirectStandardError = True
+        Using p As Process = Process.Start(psi)
+            Xdotool = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+        End Using
+    End Function
+
+    ''' <summary>Waits for a shown window whose title contains strTitle (the exact title when blnExact).</summary>
+    Public Function Window(ByVal strTitle As String, Optional ByVal blnExact As Boolean = False) As String
+        For intTry As Integer = 1 To 150
+            For Each strId As String In Xdotool("search --onlyvisible --name .").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                Dim strName As String = Xdotool("getwindowname " & strId).TrimEnd()
+                If strName = strTitle OrElse (Not blnExact AndAlso strName.Contains(strTitle)) Then
+                    Return strId
+                End If
+            Next
+            Threading.Thread.Sleep(200)
+        Next
+        Throw New TimeoutException("no window " & strTitle)
+    End Function
+
+    ''' <summary>Clicks into the window (Mono gives it the keyboard then) and sends the keys.</summary>
+    Public Sub Keys(ByVal strWindow As String, ByVal strKeys As String)
+        Xdotool("mousemove --window " & strWindow & " 4 4 click 1")
+        Threading.Thread.Sleep(200)
+        Xdotool("key --window " & strWindow & " " & strKeys)
+        Threading.Thread.Sleep(300)
+    End Sub
+
+    Public Sub Type(ByVal strWindow As String, ByVal strText As String)
+        Xdotool("type --window " & strWindow & " " & strText)
+    End Sub
+
+    ''' <summary>Ends the program with F1 and waits for it.</summary>
+    Public Sub Quit(ByVal p As Process, ByVal strDialog As String)
+        Keys(strDialog, "F1")
+        Assert.True(p.WaitForExit(30000), "the program did not end")
+    End Sub
+
+End Module
