@@ -501,7 +501,7 @@ Partial Public Class mFrmMT0556
         mstrXml画面定義_File = gstrAPL_PATH & mstr画面定義_File
 
         ' A missing definition file is recreated from built-in defaults and saved, so later starts
-        ' read the file. A file that fails to deserialize shows a message and closes the form.
+        ' read the file. A file that fails to deserialize shows a message and ends the program.
         If System.IO.File.Exists(mstrXml画面定義_File) = True Then
             Dim objReader_1 As New System.IO.StreamReader(mstrXml画面定義_File, Shift_JIS)
 
@@ -521,7 +521,7 @@ Partial Public Class mFrmMT0556
                 End With
 
                 objReader_1.Close()
-                Call Me.Close()
+                End
 
             End Try
         Else

@@ -182,7 +182,11 @@ Public Module modMT0556
     ''' </summary>
     Public Sub Main()
         Call subObject_Create()
-        Application.Run(New mFrmMT0556)
+        Dim frmMT0556 As New mFrmMT0556
+        ' The program ends with its form: under Mono a close from inside the dialog's own loop
+        ' (F1) would leave Application.Run waiting.
+        AddHandler frmMT0556.FormClosed, Sub() End
+        Application.Run(frmMT0556)
     End Sub
 
     ''' <summary>

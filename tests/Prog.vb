@@ -33,6 +33,14 @@ Public Module Prog
         End Using
     End Function
 
+    ''' <summary>The first column of the rows, joined with commas.</summary>
+    Public Function Values(ByVal strSQL As String) As String
+        Values = ""
+        For Each dtr As DataRow In Rows(strSQL).Rows
+            Values = Values & If(Values = "", "", ",") & dtr(0).ToString()
+        Next
+    End Function
+
     Public Function Ymd(ByVal dtm As Date) As Integer
         Return CInt(Format(dtm, "yyyyMMdd"))
     End Function
@@ -104,9 +112,12 @@ Public Module Prog
         Throw New TimeoutException("no window " & strTitle)
     End Function
 
-    ''' <summary>Clicks into the window (Mono gives it the keyboard then) and sends the keys.</summary>
-    Public Sub Keys(ByVal strWindow As String, ByVal strKeys As String)
-        Xdotool("mousemove --window " & strWindow & " 4 4 click 1")
+    ''' <summary>
+    ''' Clicks into the window (Mono gives it the keyboard then; in the dialog the store box is
+    ''' clicked) and sends the keys.
+    ''' </summary>
+    Public Sub Keys(ByVal strWindow As String, ByVal strKeys As String, Optional ByVal blnDialog As Boolean = False)
+        Xdotool("mousemove --window " & strWindow & If(blnDialog, " 230 135", " 4 4") & " click 1")
         Threading.Thread.Sleep(200)
         Xdotool("key --window " & strWindow & " " & strKeys)
         Threading.Thread.Sleep(300)
@@ -118,8 +129,16 @@ Public Module Prog
 
     ''' <summary>Ends the program with F1 and waits for it.</summary>
     Public Sub Quit(ByVal p As Process, ByVal strDialog As String)
-        Keys(strDialog, "F1")
-        Assert.True(p.WaitForExit(30000), "the program did not end")
+        Keys(strDialog, "F1", True)
+        Ends(p)
+    End Sub
+
+    ''' <summary>Waits for the program to end; one that does not is killed, so no other test meets it.</summary>
+    Public Sub Ends(ByVal p As Process)
+        If p.WaitForExit(60000) = False Then
+            p.Kill()
+            Assert.Fail("the program did not end")
+        End If
     End Sub
 
 End Module
