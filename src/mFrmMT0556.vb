@@ -1969,7 +1969,7 @@ Partial Public Class mFrmMT0556
 
 		Catch ex As System.Exception
 			MsgBox(ex.Message)
-			gobjCommDB.psbログ出力ERR_LOG("MT0566", strSQL, Nothing)
+			gobjCommDB.psbログ出力ERR_LOG(C_PGMID, strSQL, Nothing)
 			FncSQL_Read_Exec = False
 		End Try
 

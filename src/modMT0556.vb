@@ -21,7 +21,7 @@ Public Module modMT0556
     ' A caller that already holds an open connection may set it before the form loads.
     Public mcnnMate As New OracleConnection
     Public mblnFrmChg_Cancel As Boolean
-    Public gdtbMain As New DataTable
+    Public gdtbMain As DataTable
     Public gblnAutoRun As Boolean
     Public gintDate As Integer
 
@@ -202,6 +202,7 @@ Public Module modMT0556
         gobjSNAME = New clsSNAME
         gobjIDOTZ = New clsIDOTZ
         gobj日付管理 = New cls日付管理
+        gdtbMain = New DataTable
         gFrmプリント範囲 = New Frmプリント範囲
         gFrmMs_Get = New FrmMs_Get
         gFrm買掛売掛明細 = New Frm買掛売掛明細

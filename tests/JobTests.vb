@@ -62,15 +62,7 @@ Public Class JobTests
         Item(3, 4903, 8, 5, 3, 300, 250, Today, 2)
         Item(4, 4904, 8, 5, 3, 300, 250, Today, 2)
         Item(3, 4913, 8, 5, 3, 300, 250, Today, 9)
-        subObject_Create()
-        Dim frm As New mFrmMT0556
-        frm.PblnAutoRun = True
-        frm.PstrTenpoBara = ""
-        frm.PintTenpo_S = 3
-        frm.PintTenpo_E = 3
-        frm.PintCD_S = 1
-        frm.PintCD_E = 5
-        Application.Run(frm)
+        Caller(3, 3, 1, 5)
         Assert.Equal("3 4903 500.00", Values("SELECT CONCAT(TENPO, ' ', JAN, ' ', UKEI) FROM IDOTZ"))
     End Sub
 

@@ -60,20 +60,37 @@ Public Module Prog
     End Sub
 
     ''' <summary>
-    ''' One item of a store: counted at the stocktaking date (ten days before), bought and sold after
-    ''' it, all at the old price; reserved at the new price (code intCd) from dtmStart, SYOHN at the
-    ''' new price.
+    ''' One item of a store: counted at the stocktaking date (ten days ago), bought (five days ago)
+    ''' and sold (three days ago), all at the old price; reserved at the new price (code intCd) from
+    ''' dtmStart, SYOHN at the new price.
     ''' </summary>
     Public Sub Item(ByVal intTenpo As Integer, ByVal lngJan As Long, ByVal intCount As Integer, ByVal intBought As Integer, ByVal intSold As Integer,
                     ByVal intOld As Integer, ByVal intNew As Integer, ByVal dtmStart As Date, Optional ByVal intCd As Integer = 1)
         Dim strKey As String = "1, " & intTenpo & ", " & lngJan & ", "
         Sql("INSERT INTO TENPO (KAISYA, CD) VALUES (1, " & intTenpo & ")",
-            "INSERT INTO TANRI (KAISYA, CD, TAN_DATE) VALUES (1, " & intTenpo & ", " & Ymd(dtmStart.AddDays(-10)) & ")",
-            "INSERT INTO ZAITZ (KAISYA, TENPO, JAN, S_DATE, TAKOSU, TAUKEI, TAUKEIS) VALUES (" & strKey & Ymd(dtmStart.AddDays(-10)) & ", " & intCount & ", " & intCount * intOld & ", " & intCount * intOld & ")",
-            "INSERT INTO SITZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(dtmStart.AddDays(-5)) & ", 1, " & intBought & ", " & intBought * intOld & ", " & intBought * intOld & ")",
-            "INSERT INTO URTZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(dtmStart.AddDays(-3)) & ", 1, " & intSold & ", " & intSold * intOld & ", " & intSold * intOld & ")",
+            "INSERT INTO TANRI (KAISYA, CD, TAN_DATE) VALUES (1, " & intTenpo & ", " & Ymd(Today.AddDays(-10)) & ")",
+            "INSERT INTO ZAITZ (KAISYA, TENPO, JAN, S_DATE, TAKOSU, TAUKEI, TAUKEIS) VALUES (" & strKey & Ymd(Today.AddDays(-10)) & ", " & intCount & ", " & intCount * intOld & ", " & intCount * intOld & ")",
+            "INSERT INTO SITZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(Today.AddDays(-5)) & ", 1, " & intBought & ", " & intBought * intOld & ", " & intBought * intOld & ")",
+            "INSERT INTO URTZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(Today.AddDays(-3)) & ", 1, " & intSold & ", " & intSold * intOld & ", " & intSold * intOld & ")",
             "INSERT INTO BAIHN2 (KAISYA, TENPO, JAN, CD, STRDATE, UKIN, UKINS) VALUES (" & strKey & intCd & ", " & Ymd(dtmStart) & ", " & intNew & ", " & intNew & ")",
             "INSERT INTO SYOHN (KAISYA, TENPO, CD, UKIN, UKINS) VALUES (1, " & intTenpo & ", " & lngJan & ", " & intNew & ", " & intNew & ")")
+    End Sub
+
+    ''' <summary>Runs the form unattended in this process, as a calling program does.</summary>
+    Public Sub Caller(ByVal intTenpo_S As Integer, ByVal intTenpo_E As Integer, ByVal intCd_S As Integer, ByVal intCd_E As Integer)
+        subObject_Create()
+        Dim frm As New mFrmMT0556
+        frm.PblnAutoRun = True
+        frm.PstrTenpoBara = ""
+        frm.PintTenpo_S = intTenpo_S
+        frm.PintTenpo_E = intTenpo_E
+        frm.PintCD_S = intCd_S
+        frm.PintCD_E = intCd_E
+        Application.Run(frm)
+        ' Forms left to the finalizer crash Mono's finalizer thread.
+        For Each frmUsed As Form In {frm, gFrmプリント範囲, gFrmMs_Get, gFrm買掛売掛明細}
+            frmUsed.Dispose()
+        Next
     End Sub
 
     Public Function Log() As String
