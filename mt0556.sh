@@ -7,7 +7,7 @@ cd "$(dirname "$0")"
 top=$PWD
 
 need=""
-for p in mono-runtime mono-devel libmono-system-windows-forms4.0-cil mariadb-server xvfb xdotool; do
+for p in mono-runtime mono-devel libmono-system-windows-forms4.0-cil mariadb-server xvfb xdotool fonts-ipafont-gothic; do
     dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
@@ -26,9 +26,10 @@ mariadb -e "CREATE DATABASE IF NOT EXISTS mt0556 CHARACTER SET utf8mb4;
 mariadb mt0556 -e "SELECT 1 FROM MSG" >/dev/null 2>&1 || mariadb mt0556 < db/MT0556.sql
 
 export DISPLAY=${DISPLAY:-:99}
-if [ ! -e "/tmp/.X11-unix/X${DISPLAY#:}" ]; then
+if ! xdotool getdisplaygeometry >/dev/null 2>&1; then
+    rm -f "/tmp/.X${DISPLAY#:}-lock" "/tmp/.X11-unix/X${DISPLAY#:}"
     (Xvfb "$DISPLAY" -screen 0 1280x1024x24 >/dev/null 2>&1 &)
-    for i in $(seq 30); do [ -e "/tmp/.X11-unix/X${DISPLAY#:}" ] && break; sleep 1; done
+    for i in $(seq 30); do xdotool getdisplaygeometry >/dev/null 2>&1 && break; sleep 1; done
 fi
 export MONO_IOMAP=all
 

@@ -185,8 +185,11 @@ Public Module modMT0556
         Dim frmMT0556 As New mFrmMT0556
         ' The program ends with its form: under Mono a close from inside the dialog's own loop
         ' (F1) would leave Application.Run waiting.
-        AddHandler frmMT0556.FormClosed, Sub() End
+        AddHandler frmMT0556.FormClosed, Sub() Application.Exit()
         Application.Run(frmMT0556)
+        ' Disposing the dialog lets go of the message boxes Mono leaves owned by it, which would
+        ' otherwise fail when they are finalized at the end.
+        gFrmプリント範囲.Dispose()
     End Sub
 
     ''' <summary>

@@ -12,6 +12,8 @@ Public Module Prog
     Public ReadOnly DefinitionFile As String = Path.Combine(Dir, "INI", "MT0556_売変差額在庫データ作成.xml")
     Public ReadOnly LogFile As String = Path.Combine(Dir, "LOG", "MT0556.log")
     Public ReadOnly Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
+    Public Const C_STORE_BOX As String = "230 135"
+    Public Const C_DATE_BOX As String = "230 210"
     Private Const C_CONN As String = "Server=localhost;Port=3306;Database=mt0556;User ID=mt0556;Password=mt0556"
 
     Public Sub Sql(ByVal ParamArray strSQL() As String)
@@ -130,11 +132,11 @@ Public Module Prog
     End Function
 
     ''' <summary>
-    ''' Clicks into the window (Mono gives it the keyboard then; in the dialog the store box is
-    ''' clicked) and sends the keys.
+    ''' Clicks into the window at strAt (Mono gives it the keyboard then; in the dialog, a box) and
+    ''' sends the keys.
     ''' </summary>
-    Public Sub Keys(ByVal strWindow As String, ByVal strKeys As String, Optional ByVal blnDialog As Boolean = False)
-        Xdotool("mousemove --window " & strWindow & If(blnDialog, " 230 135", " 4 4") & " click 1")
+    Public Sub Keys(ByVal strWindow As String, ByVal strKeys As String, Optional ByVal strAt As String = "4 4")
+        Xdotool("mousemove --window " & strWindow & " " & strAt & " click 1")
         Threading.Thread.Sleep(200)
         Xdotool("key --window " & strWindow & " " & strKeys)
         Threading.Thread.Sleep(300)
@@ -146,7 +148,7 @@ Public Module Prog
 
     ''' <summary>Ends the program with F1 and waits for it.</summary>
     Public Sub Quit(ByVal p As Process, ByVal strDialog As String)
-        Keys(strDialog, "F1", True)
+        Keys(strDialog, "F1", C_STORE_BOX)
         Ends(p)
     End Sub
 

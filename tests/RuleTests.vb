@@ -62,12 +62,12 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub F12_ReasonCode0Warns_NothingToApplyShowsMessage15()
+    Public Sub F12_ReasonCode0Warns_NothingToApplyShowsMessage15_AnotherDayNeedsYes()
         Reset(21, 0)
         Item(3, 4901, 10, 0, 0, 300, 250, Today)
         Dim p = Start("")
         Dim strDialog As String = Window("MT0556予約売価適用処理", True)
-        Keys(strDialog, "F12", True)
+        Keys(strDialog, "F12", C_STORE_BOX)
         Keys(Window("警告", True), "Return")
         Quit(p, strDialog)
         Assert.Equal("", Values("SELECT TENPO FROM IDOTZ"))
@@ -75,10 +75,24 @@ Public Class RuleTests
         Reset(21, 22)
         p = Start("")
         strDialog = Window("MT0556予約売価適用処理", True)
-        Keys(strDialog, "F12", True)
+        Keys(strDialog, "F12", C_STORE_BOX)
         Keys(Window("MT0556", True), "Return")
         Quit(p, strDialog)
         Assert.Contains("実行すべき差額データはありませんでした。", Log())
+
+        Item(3, 4901, 10, 0, 0, 300, 250, Today.AddDays(-1))
+        p = Start("")
+        strDialog = Window("MT0556予約売価適用処理", True)
+        Keys(strDialog, "End BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace BackSpace", C_DATE_BOX)
+        Type(strDialog, Format(Today.AddDays(-1), "yyyy/MM/dd"))
+        Keys(strDialog, "F12", C_DATE_BOX)
+        Keys(Window("No", True), "space")
+        Assert.Equal("", Values("SELECT TENPO FROM IDOTZ"))
+        Keys(strDialog, "F12", C_STORE_BOX)
+        Keys(Window("Yes", True), "space")
+        Keys(Window("確認", True), "Return")
+        Quit(p, strDialog)
+        Assert.Equal("3 11 21 4901 1 500.00 500.00", Values(C_IDOTZ & Ymd(Today.AddDays(-1))))
     End Sub
 
 End Class
