@@ -28,7 +28,7 @@ mariadb mt0556 -e "SELECT 1 FROM MSG" >/dev/null 2>&1 || mariadb mt0556 < db/MT0
 export DISPLAY=${DISPLAY:-:99}
 if ! xdotool getdisplaygeometry >/dev/null 2>&1; then
     rm -f "/tmp/.X${DISPLAY#:}-lock" "/tmp/.X11-unix/X${DISPLAY#:}"
-    (Xvfb "$DISPLAY" -screen 0 1280x1024x24 >/dev/null 2>&1 &)
+    (Xvfb "$DISPLAY" -screen 0 1280x1024x24 -noreset >/dev/null 2>&1 &)
     for i in $(seq 30); do xdotool getdisplaygeometry >/dev/null 2>&1 && break; sleep 1; done
 fi
 export MONO_IOMAP=all
