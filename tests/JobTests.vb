@@ -30,7 +30,7 @@ Public Class JobTests
         Reset(21, 22)
         Item(3, 4901, 8, 5, 3, 300, 250, Today)     '10 in stock: 3000 -> 2500
         Item(5, 4902, 2, 0, 0, 100, 150, Today)     ' 2 in stock:  200 ->  300
-        Sql("INSERT INTO IDOTZ (KAISYA, S_DATE, KUBN, TENPO, FRKUBN, UKEI) VALUES (1, " & Ymd(Today) & ", 11, 3, 21, 999)")
+        Sql("INSERT INTO IDOTZ (KAISYA, S_DATE, KUBN, TENPO, FRKUBN, UKEI) VALUES (1, @p0, 11, 3, 21, 999)", Ymd(Today))
         Dim p = Start("")
         Dim strDialog As String = Window(C_DIALOG, True)
         Keys(strDialog, "F12", C_STORE_BOX)
@@ -52,7 +52,7 @@ Public Class JobTests
         Next
         Dim p = Start("1,3-7,0,999")
         Ends(p)
-        Assert.Equal("3,7", Values("SELECT TENPO FROM IDOTZ WHERE S_DATE = " & Ymd(dtmRun) & " ORDER BY TENPO"))
+        Assert.Equal("3,7", Values("SELECT TENPO FROM IDOTZ WHERE S_DATE = @p0 ORDER BY TENPO", Ymd(dtmRun)))
         Assert.Equal(2, Split(Log(), "自動 売価差額在庫データ適用を実行しました。").Length - 1)
     End Sub
 

@@ -16,30 +16,34 @@ Public Module Prog
     Public Const C_DATE_BOX As String = "230 210"
     Private Const C_CONN As String = "Server=localhost;Port=3306;Database=mt0556;User ID=mt0556;Password=mt0556"
 
-    Public Sub Sql(ByVal ParamArray strSQL() As String)
-        Using cnn As New MySqlConnection(C_CONN)
+    ''' <summary>A statement whose values are handed in beside it, as @p0, @p1 and so on.</summary>
+    Public Sub Sql(ByVal strSQL As String, ByVal ParamArray objValues() As Object)
+        Using cnn As New MySqlConnection(C_CONN), cmd As MySqlCommand = Command(strSQL, cnn, objValues)
             cnn.Open()
-            For Each strOne As String In strSQL
-                Using cmd As New MySqlCommand(strOne, cnn)
-                    cmd.ExecuteNonQuery()
-                End Using
-            Next
+            cmd.ExecuteNonQuery()
         End Using
     End Sub
 
-    Public Function Rows(ByVal strSQL As String) As DataTable
+    Public Function Rows(ByVal strSQL As String, ByVal ParamArray objValues() As Object) As DataTable
         Rows = New DataTable
-        Using cnn As New MySqlConnection(C_CONN), cmd As New MySqlCommand(strSQL, cnn)
+        Using cnn As New MySqlConnection(C_CONN), cmd As MySqlCommand = Command(strSQL, cnn, objValues)
             cnn.Open()
             Rows.Load(cmd.ExecuteReader())
         End Using
     End Function
 
     ''' <summary>The first column of the rows, joined with commas.</summary>
-    Public Function Values(ByVal strSQL As String) As String
+    Public Function Values(ByVal strSQL As String, ByVal ParamArray objValues() As Object) As String
         Values = ""
-        For Each dtr As DataRow In Rows(strSQL).Rows
+        For Each dtr As DataRow In Rows(strSQL, objValues).Rows
             Values = Values & If(Values = "", "", ",") & dtr(0).ToString()
+        Next
+    End Function
+
+    Private Function Command(ByVal strSQL As String, ByVal cnn As MySqlConnection, ByVal objValues() As Object) As MySqlCommand
+        Command = New MySqlCommand(strSQL, cnn)
+        For intIdx As Integer = 0 To objValues.Length - 1
+            Command.Parameters.AddWithValue("@p" & intIdx, objValues(intIdx))
         Next
     End Function
 
@@ -55,7 +59,7 @@ Public Module Prog
         For Each strTable As String In Split("TENPO TANRI ZAITZ SITZM URTZM IDOTZ BAIHN2 SYOHN SNAME")
             Sql("DELETE FROM " & strTable)
         Next
-        Sql("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1, VALUE2) VALUES (1, 999, 368, " & int格下 & ", " & int格上 & ")")
+        Sql("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1, VALUE2) VALUES (1, 999, 368, @p0, @p1)", int格下, int格上)
         File.Copy(Path.Combine(Dir, "..", "..", "..", "..", "src", "INI", "初期設定.xml"), SettingsFile, True)
         File.Delete(DefinitionFile)
         File.Delete(LogFile)
@@ -68,14 +72,13 @@ Public Module Prog
     ''' </summary>
     Public Sub Item(ByVal intTenpo As Integer, ByVal lngJan As Long, ByVal intCount As Integer, ByVal intBought As Integer, ByVal intSold As Integer,
                     ByVal intOld As Integer, ByVal intNew As Integer, ByVal dtmStart As Date, Optional ByVal intCd As Integer = 1)
-        Dim strKey As String = "1, " & intTenpo & ", " & lngJan & ", "
-        Sql("INSERT INTO TENPO (KAISYA, CD) VALUES (1, " & intTenpo & ")",
-            "INSERT INTO TANRI (KAISYA, CD, TAN_DATE) VALUES (1, " & intTenpo & ", " & Ymd(Today.AddDays(-10)) & ")",
-            "INSERT INTO ZAITZ (KAISYA, TENPO, JAN, S_DATE, TAKOSU, TAUKEI, TAUKEIS) VALUES (" & strKey & Ymd(Today.AddDays(-10)) & ", " & intCount & ", " & intCount * intOld & ", " & intCount * intOld & ")",
-            "INSERT INTO SITZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(Today.AddDays(-5)) & ", 1, " & intBought & ", " & intBought * intOld & ", " & intBought * intOld & ")",
-            "INSERT INTO URTZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (" & strKey & Ymd(Today.AddDays(-3)) & ", 1, " & intSold & ", " & intSold * intOld & ", " & intSold * intOld & ")",
-            "INSERT INTO BAIHN2 (KAISYA, TENPO, JAN, CD, STRDATE, UKIN, UKINS) VALUES (" & strKey & intCd & ", " & Ymd(dtmStart) & ", " & intNew & ", " & intNew & ")",
-            "INSERT INTO SYOHN (KAISYA, TENPO, CD, UKIN, UKINS) VALUES (1, " & intTenpo & ", " & lngJan & ", " & intNew & ", " & intNew & ")")
+        Sql("INSERT INTO TENPO (KAISYA, CD) VALUES (1, @p0)", intTenpo)
+        Sql("INSERT INTO TANRI (KAISYA, CD, TAN_DATE) VALUES (1, @p0, @p1)", intTenpo, Ymd(Today.AddDays(-10)))
+        Sql("INSERT INTO ZAITZ (KAISYA, TENPO, JAN, S_DATE, TAKOSU, TAUKEI, TAUKEIS) VALUES (1, @p0, @p1, @p2, @p3, @p4, @p4)", intTenpo, lngJan, Ymd(Today.AddDays(-10)), intCount, intCount * intOld)
+        Sql("INSERT INTO SITZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (1, @p0, @p1, @p2, 1, @p3, @p4, @p4)", intTenpo, lngJan, Ymd(Today.AddDays(-5)), intBought, intBought * intOld)
+        Sql("INSERT INTO URTZM (KAISYA, TENPO, JAN, S_DATE, KUBN, KOSU, UKEI, UKEIS) VALUES (1, @p0, @p1, @p2, 1, @p3, @p4, @p4)", intTenpo, lngJan, Ymd(Today.AddDays(-3)), intSold, intSold * intOld)
+        Sql("INSERT INTO BAIHN2 (KAISYA, TENPO, JAN, CD, STRDATE, UKIN, UKINS) VALUES (1, @p0, @p1, @p2, @p3, @p4, @p4)", intTenpo, lngJan, intCd, Ymd(dtmStart), intNew)
+        Sql("INSERT INTO SYOHN (KAISYA, TENPO, CD, UKIN, UKINS) VALUES (1, @p0, @p1, @p2, @p2)", intTenpo, lngJan, intNew)
     End Sub
 
     ''' <summary>Runs the form unattended in this process, as a calling program does.</summary>
