@@ -1139,8 +1139,8 @@ Partial Public Class mFrmMT0556
 
 				Case C_F実行
 
-					' A manual run stops when either code is 0.
-					If gdec格下 = 0 Or gdec格上 = 0 Then
+					' A manual run stops only when both codes are 0, as an unattended run does.
+					If gdec格下 = 0 And gdec格上 = 0 Then
 						MessageBox.Show("差額在庫データを作成しない設定になっています（その他名マスタ）。", "警告", MessageBoxButtons.OK)
 						Exit Sub
 					End If
@@ -1625,10 +1625,10 @@ Partial Public Class mFrmMT0556
                         .intITAK = dtrZaikoRow("ITAK")
                         .intTAXKUBN = dtrZaikoRow("URITAX")
                         .decKOSU = 0
-                        .decDKIN = CInt(dtrZaikoRow("DKIN"))
-                        .decDKINS = CInt(dtrZaikoRow("DKINS"))
-                        .decUKIN = CInt(dtrZaikoRow("UKIN"))
-                        .decUKINS = CInt(dtrZaikoRow("UKINS"))
+                        .decDKIN = CDec(dtrZaikoRow("DKIN"))
+                        .decDKINS = CDec(dtrZaikoRow("DKINS"))
+                        .decUKIN = CDec(dtrZaikoRow("UKIN"))
+                        .decUKINS = CDec(dtrZaikoRow("UKINS"))
                         .decDKEI = 0
                         .decDKEIS = 0
                         ' Amounts are stored as absolute values, and the direction is carried only

@@ -62,8 +62,8 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub F12_ReasonCode0Warns_NothingToApplyShowsMessage15_AnotherDayNeedsYes()
-        Reset(21, 0)
+    Public Sub F12_BothReasonCodes0Warn_NothingToApplyShowsMessage15_AnotherDayNeedsYes_MarkdownCodeAloneRuns()
+        Reset(0, 0)
         Item(3, 4901, 10, 0, 0, 300, 250, Today)
         Dim p = Start("")
         Dim strDialog As String = Window("MT0556予約売価適用処理", True)
@@ -72,7 +72,7 @@ Public Class RuleTests
         Quit(p, strDialog)
         Assert.Equal("", Values("SELECT TENPO FROM IDOTZ"))
 
-        Reset(21, 22)
+        Reset(21, 0)
         p = Start("")
         strDialog = Window("MT0556予約売価適用処理", True)
         Keys(strDialog, "F12", C_STORE_BOX)
