@@ -892,7 +892,7 @@ Partial Public Class mFrmMT0556
 		Dim intCSV_Write_Status As Integer
 
 		With gobjCommDB
-			If .FncGET_MSG(C_委託T, C_委託T) = True Then   
+			If .FncGET_MSG(26, 26) = True Then   
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 			End If
 		End With
@@ -918,7 +918,7 @@ Partial Public Class mFrmMT0556
 			If fncCSV_Write_Head() = True Then       
 				If fncCSV_Write_Item() = True Then       
 					With gobjCommDB
-						If .FncGET_MSG(C_レポートF, C_レポートF) = True Then   
+						If .FncGET_MSG(27, 27) = True Then   
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 						End If
 					End With
@@ -930,7 +930,7 @@ Partial Public Class mFrmMT0556
 
 		ElseIf intCSV_Write_Status = 1 Then
 			With gobjCommDB
-				If .FncGET_MSG(C_担当者F, C_担当者F) = True Then   
+				If .FncGET_MSG(21, 21) = True Then   
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 				End If
 			End With
@@ -938,7 +938,7 @@ Partial Public Class mFrmMT0556
 
 		ElseIf intCSV_Write_Status = 2 Then
 			With gobjCommDB
-				If .FncGET_MSG(C_担当者T, C_担当者T) = True Then   
+				If .FncGET_MSG(22, 22) = True Then   
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 				End If
 			End With
@@ -946,7 +946,7 @@ Partial Public Class mFrmMT0556
 
 		Else
 			With gobjCommDB
-				If .FncGET_MSG(C_得意先T, C_得意先T) = True Then   
+				If .FncGET_MSG(20, 20) = True Then   
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 				End If
 			End With
@@ -970,7 +970,7 @@ Partial Public Class mFrmMT0556
 			End If
 		Else
 			With gobjCommDB
-				If .FncGET_MSG(C_得意先T, C_得意先T) = True Then   
+				If .FncGET_MSG(20, 20) = True Then   
                     MsgBox(.mstrMsg_1)
 				End If
 			End With
@@ -991,7 +991,7 @@ Partial Public Class mFrmMT0556
 			fncCSV_Write_Title = True
 		Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then   
+                If .FncGET_MSG(20, 20) = True Then   
                     MsgBox(.mstrMsg_1)
                 End If
             End With
