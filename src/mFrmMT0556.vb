@@ -107,8 +107,7 @@ Partial Public Class mFrmMT0556
 
     ''' <summary>
     ''' Each item owns a From/To index pair: From = 2n - 1, To = 2n. Example: store (1) gives 1 and
-    ''' 2, register (15) gives 29 and 30. The definition readers also use these values as field
-    ''' positions 18 to 30.
+    ''' 2, register (15) gives 29 and 30.
     ''' </summary>
     Private Const C_店舗F As Integer = (C_店舗 * 2) - 1
     Private Const C_年月F As Integer = (C_年月 * 2) - 1
@@ -719,25 +718,24 @@ Partial Public Class mFrmMT0556
             .mstrHeaderNm15 = strData(15)
             .mstrHeaderNm16 = strData(16)
             .mstrHeaderNm17 = strData(17)
-            .mstrHeaderNm18 = strData(C_商品T)
-            .mstrHeaderNm19 = strData(C_得意先F)
-            .mstrHeaderNm20 = strData(C_得意先T)
-            .mstrHeaderNm21 = strData(C_担当者F)
-            .mstrHeaderNm22 = strData(C_担当者T)
-            .mstrHeaderNm23 = strData(C_クラスF)
-            .mstrHeaderNm24 = strData(C_クラスT)
-            .mstrHeaderNm25 = strData(C_委託F)
-            .mstrHeaderNm26 = strData(C_委託T)
-            .mstrHeaderNm27 = strData(C_レポートF)
-            .mstrHeaderNm28 = strData(C_レポートT)
-            .mstrHeaderNm29 = strData(C_レジF)
-            .mstrHeaderNm30 = strData(C_レジT)
+            .mstrHeaderNm18 = strData(18)
+            .mstrHeaderNm19 = strData(19)
+            .mstrHeaderNm20 = strData(20)
+            .mstrHeaderNm21 = strData(21)
+            .mstrHeaderNm22 = strData(22)
+            .mstrHeaderNm23 = strData(23)
+            .mstrHeaderNm24 = strData(24)
+            .mstrHeaderNm25 = strData(25)
+            .mstrHeaderNm26 = strData(26)
+            .mstrHeaderNm27 = strData(27)
+            .mstrHeaderNm28 = strData(28)
+            .mstrHeaderNm29 = strData(29)
+            .mstrHeaderNm30 = strData(30)
         End With
 
     End Sub
     ''' <summary>
-    ''' Reads fields 1 to 30. Positions 18 to 30 are addressed through the From/To constants, whose
-    ''' values match those positions.
+    ''' Reads fields 1 to 30.
     ''' </summary>
     Private Sub subチェックボックス定義変換処理(ByVal strData() As String, ByVal intI As Integer)
 
@@ -759,19 +757,19 @@ Partial Public Class mFrmMT0556
             .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
             .mintchkNm3_Y = strData(17)
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = strData(C_得意先F)
-            .mintchkNm4_X = strData(C_得意先T)
-            .mintchkNm4_Y = strData(C_担当者F)
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = strData(C_クラスF)
-            .mintchkNm5_X = strData(C_クラスT)
-            .mintchkNm5_Y = strData(C_委託F)
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = strData(C_レポートF)
-            .mintchkNm6_X = strData(C_レポートT)
-            .mintchkNm6_Y = strData(C_レジF)
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = strData(19)
+            .mintchkNm4_X = strData(20)
+            .mintchkNm4_Y = strData(21)
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = strData(23)
+            .mintchkNm5_X = strData(24)
+            .mintchkNm5_Y = strData(25)
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = strData(27)
+            .mintchkNm6_X = strData(28)
+            .mintchkNm6_Y = strData(29)
+            .mstrchkNm6 = strData(30)
         End With
 
     End Sub
@@ -795,24 +793,24 @@ Partial Public Class mFrmMT0556
             .mblnchkNm3Flag = strData(15)
             .mintchkNm3_X = strData(16)
             .mintchkNm3_Y = strData(17)
-            .mstrchkNm3 = strData(C_商品T)
-            .mblnchkNm4Flag = strData(C_得意先F)
-            .mintchkNm4_X = strData(C_得意先T)
-            .mintchkNm4_Y = strData(C_担当者F)
-            .mstrchkNm4 = strData(C_担当者T)
-            .mblnchkNm5Flag = strData(C_クラスF)
-            .mintchkNm5_X = strData(C_クラスT)
-            .mintchkNm5_Y = strData(C_委託F)
-            .mstrchkNm5 = strData(C_委託T)
-            .mblnchkNm6Flag = strData(C_レポートF)
-            .mintchkNm6_X = strData(C_レポートT)
-            .mintchkNm6_Y = strData(C_レジF)
-            .mstrchkNm6 = strData(C_レジT)
+            .mstrchkNm3 = strData(18)
+            .mblnchkNm4Flag = strData(19)
+            .mintchkNm4_X = strData(20)
+            .mintchkNm4_Y = strData(21)
+            .mstrchkNm4 = strData(22)
+            .mblnchkNm5Flag = strData(23)
+            .mintchkNm5_X = strData(24)
+            .mintchkNm5_Y = strData(25)
+            .mstrchkNm5 = strData(26)
+            .mblnchkNm6Flag = strData(27)
+            .mintchkNm6_X = strData(28)
+            .mintchkNm6_Y = strData(29)
+            .mstrchkNm6 = strData(30)
         End With
 
     End Sub
     ''' <summary>
-    ''' Reads fields 1 to 18 of a record. Field 18 is taken as C_商品T, which equals 18. A record with
+    ''' Reads fields 1 to 18 of a record. A record with
     ''' fewer fields throws on indexing.
     ''' </summary>
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
@@ -835,7 +833,7 @@ Partial Public Class mFrmMT0556
             .mintNnsMaxByte = strData(15)
             .mintCopyFlag = strData(16)
             .mstrMemo1 = strData(17)
-            .mstrMemo2 = strData(C_商品T)
+            .mstrMemo2 = strData(18)
         End With
 
 	End Sub
