@@ -432,9 +432,9 @@ Partial Public Class mFrmMT0556
 
             Dim I As Integer
 
-            ' Copies the function key flags 1 to 24 (C_クラス × 2) before the explicit settings below
-            ' override some of them.
-            For I = 1 To (C_クラス * 2)
+            ' Copies the function key flags 1 to 24 before the explicit settings below override some
+            ' of them.
+            For I = 1 To 24
                 .Fkey(I) = .CntFP.mcntFPintF_FUNC(I)
             Next
 
