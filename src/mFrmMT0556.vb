@@ -378,57 +378,57 @@ Partial Public Class mFrmMT0556
             .CntFP.mcntFP_Init()
 
             .CntFP.mcntFPintF_FUNC(0) = True
-            .CntFP.mcntFPintF_FUNC(1) = True        
-            .CntFP.mcntFPstrL_NAME(1) = "F1"   
-            .CntFP.mcntFPstrB_NAME(1) = "終了" 
-            .CntFP.mcntFPcolBColor(1) = Color.LightCoral
-            .CntFP.mcntFPcolFColor(1) = Color.Black
-            .CntFP.mcntFPintF_FUNC(3) = False        
-            .CntFP.mcntFPstrL_NAME(3) = "F3"   
-            .CntFP.mcntFPstrB_NAME(3) = "中止" 
-            .CntFP.mcntFPcolBColor(3) = Color.LightPink
-            .CntFP.mcntFPcolFColor(3) = Color.Red
+            .CntFP.mcntFPintF_FUNC(C_F終了) = True        
+            .CntFP.mcntFPstrL_NAME(C_F終了) = "F1"   
+            .CntFP.mcntFPstrB_NAME(C_F終了) = "終了" 
+            .CntFP.mcntFPcolBColor(C_F終了) = Color.LightCoral
+            .CntFP.mcntFPcolFColor(C_F終了) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F中止) = False        
+            .CntFP.mcntFPstrL_NAME(C_F中止) = "F3"   
+            .CntFP.mcntFPstrB_NAME(C_F中止) = "中止" 
+            .CntFP.mcntFPcolBColor(C_F中止) = Color.LightPink
+            .CntFP.mcntFPcolFColor(C_F中止) = Color.Red
 
 
-            .CntFP.mcntFPintF_FUNC(5) = False        
-            .CntFP.mcntFPstrL_NAME(5) = "F5"   
-            .CntFP.mcntFPstrB_NAME(5) = "表示" 
-            .CntFP.mcntFPcolBColor(5) = gcolB表示 
-            .CntFP.mcntFPcolFColor(5) = gcolF表示 
-            .CntFP.mcntFPintF_FUNC(6) = False        
-            .CntFP.mcntFPstrL_NAME(6) = "F6"  
-            .CntFP.mcntFPstrB_NAME(6) = "即印字" 
-            .CntFP.mcntFPcolBColor(6) = gcolB即印字  
-            .CntFP.mcntFPcolFColor(6) = gcolF即印字 
-            .CntFP.mcntFPintF_FUNC(7) = False        
-            .CntFP.mcntFPstrL_NAME(7) = "F7"   
-            .CntFP.mcntFPstrB_NAME(7) = "ＰＤＦ" 
-            .CntFP.mcntFPcolBColor(7) = gcolBＰＤＦ 
-            .CntFP.mcntFPcolFColor(7) = gcolFＰＤＦ 
-            .CntFP.mcntFPintF_FUNC(8) = False        
-            .CntFP.mcntFPstrL_NAME(8) = "F8"   
-            .CntFP.mcntFPstrB_NAME(8) = "ＣＳＶ" 
-            .CntFP.mcntFPcolBColor(8) = gcolBＣＳＶ  
-            .CntFP.mcntFPcolFColor(8) = gcolFＣＳＶ 
+            .CntFP.mcntFPintF_FUNC(C_F印刷) = False        
+            .CntFP.mcntFPstrL_NAME(C_F印刷) = "F5"   
+            .CntFP.mcntFPstrB_NAME(C_F印刷) = "表示" 
+            .CntFP.mcntFPcolBColor(C_F印刷) = gcolB表示 
+            .CntFP.mcntFPcolFColor(C_F印刷) = gcolF表示 
+            .CntFP.mcntFPintF_FUNC(C_F即印刷) = False        
+            .CntFP.mcntFPstrL_NAME(C_F即印刷) = "F6"  
+            .CntFP.mcntFPstrB_NAME(C_F即印刷) = "即印字" 
+            .CntFP.mcntFPcolBColor(C_F即印刷) = gcolB即印字  
+            .CntFP.mcntFPcolFColor(C_F即印刷) = gcolF即印字 
+            .CntFP.mcntFPintF_FUNC(C_FＰＤＦ) = False        
+            .CntFP.mcntFPstrL_NAME(C_FＰＤＦ) = "F7"   
+            .CntFP.mcntFPstrB_NAME(C_FＰＤＦ) = "ＰＤＦ" 
+            .CntFP.mcntFPcolBColor(C_FＰＤＦ) = gcolBＰＤＦ 
+            .CntFP.mcntFPcolFColor(C_FＰＤＦ) = gcolFＰＤＦ 
+            .CntFP.mcntFPintF_FUNC(C_FＣＳＶ) = False        
+            .CntFP.mcntFPstrL_NAME(C_FＣＳＶ) = "F8"   
+            .CntFP.mcntFPstrB_NAME(C_FＣＳＶ) = "ＣＳＶ" 
+            .CntFP.mcntFPcolBColor(C_FＣＳＶ) = gcolBＣＳＶ  
+            .CntFP.mcntFPcolFColor(C_FＣＳＶ) = gcolFＣＳＶ 
 
 
-            .CntFP.mcntFPintF_FUNC(12) = True       
-            .CntFP.mcntFPstrL_NAME(12) = "F12"  
-            .CntFP.mcntFPstrB_NAME(12) = "実行" 
-            .CntFP.mcntFPcolBColor(12) = Color.White 
-            .CntFP.mcntFPcolFColor(12) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F実行) = True       
+            .CntFP.mcntFPstrL_NAME(C_F実行) = "F12"  
+            .CntFP.mcntFPstrB_NAME(C_F実行) = "実行" 
+            .CntFP.mcntFPcolBColor(C_F実行) = Color.White 
+            .CntFP.mcntFPcolFColor(C_F実行) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(13) = False       
-            .CntFP.mcntFPstrL_NAME(13) = "F1 " 
-            .CntFP.mcntFPstrB_NAME(13) = "担当者" 
-            .CntFP.mcntFPcolBColor(13) = Color.LightGray  
-            .CntFP.mcntFPcolFColor(13) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F担当) = False       
+            .CntFP.mcntFPstrL_NAME(C_F担当) = "F1 " 
+            .CntFP.mcntFPstrB_NAME(C_F担当) = "担当者" 
+            .CntFP.mcntFPcolBColor(C_F担当) = Color.LightGray  
+            .CntFP.mcntFPcolFColor(C_F担当) = Color.Black
 
-            .CntFP.mcntFPintF_FUNC(17) = False       
-            .CntFP.mcntFPstrL_NAME(17) = "F5 " 
-            .CntFP.mcntFPstrB_NAME(17) = "設定" 
-            .CntFP.mcntFPcolBColor(17) = Color.LightGray  
-            .CntFP.mcntFPcolFColor(17) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F設定) = False       
+            .CntFP.mcntFPstrL_NAME(C_F設定) = "F5 " 
+            .CntFP.mcntFPstrB_NAME(C_F設定) = "設定" 
+            .CntFP.mcntFPcolBColor(C_F設定) = Color.LightGray  
+            .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
 
             Dim I As Integer
 
@@ -447,15 +447,15 @@ Partial Public Class mFrmMT0556
             .CntHP.mcntHP_Disp()
 
             'Fkey表示処理
-            .Fkey(1) = True     'F1
-            .Fkey(3) = True     'F3
-            .Fkey(5) = False     'F5
-            .Fkey(6) = False     'F6
-            .Fkey(7) = False     'F7
-            .Fkey(8) = False     'F8
-            .Fkey(12) = True    'F12    
-            .Fkey(13) = True    'F13    
-            .Fkey(17) = True    'F17    
+            .Fkey(C_F終了) = True     'F1
+            .Fkey(C_F中止) = True     'F3
+            .Fkey(C_F印刷) = False     'F5
+            .Fkey(C_F即印刷) = False     'F6
+            .Fkey(C_FＰＤＦ) = False     'F7
+            .Fkey(C_FＣＳＶ) = False     'F8
+            .Fkey(C_F実行) = True    'F12    
+            .Fkey(C_F担当) = True    'F13    
+            .Fkey(C_F設定) = True    'F17    
             Call .subFkey_Function()
 
             ' Command parameters are applied after the dialog is set up and before it is shown, so
