@@ -304,8 +304,6 @@ Partial Public Class mFrmMT0556
 
 
 		'７. その他名称マスタ（各チェーン毎の表示項目を設定）
-		Dim decTemp As Decimal = 0
-		Dim decTemp2 As Decimal = 0
 
 		' Reads the markdown (VALUE1) and markup (VALUE2) reason codes. These codes gate whether
 		' difference data is produced at all, and they become FRKUBN on every written line. If the
@@ -886,7 +884,6 @@ Partial Public Class mFrmMT0556
 
 	Private Sub subＣＳＶ書出処理()
 
-		Dim strCSV_Write_File_Name As String
 		Dim intCSV_Write_Status As Integer
 
 		With gobjCommDB
@@ -906,7 +903,6 @@ Partial Public Class mFrmMT0556
 		gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"
 		gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 		Call gobjCommDB.pfcCSV_Write_Main()
-		strCSV_Write_File_Name = gobjCommDB.mstrCSV_Write_File_Name
 		intCSV_Write_Status = gobjCommDB.mintCSV_Write_Status
 
 		' Status 0 means a file was chosen, so header, title and items are written. The path is
@@ -1104,10 +1100,7 @@ Partial Public Class mFrmMT0556
 
 	Public Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
-		Dim intOUT_NO As Integer = 0
-		Dim strExcelMsg As String = ""
 		Dim strMsgErr As String = ""
-		Dim strSQL As String = ""
 
 		mblnFrmChg_Cancel = True
 
@@ -1116,13 +1109,11 @@ Partial Public Class mFrmMT0556
 			.CntFP.cntsubFP_Disp(6)     
 			.CntFP.mcntFPstrMsg = ""       
 			.CntFP.cntsubFP_Disp(5)       
-			intOUT_NO = e
-			Select Case intOUT_NO
+			Select Case e
 
 				Case C_F設定
 					Dim frmSetting As New FrmMT0556_設定
 					frmSetting.ShowDialog()
-					frmSetting = Nothing
 					.CntFP.cntsubFP_Disp(1)
 
 				Case C_F終了   
@@ -1402,7 +1393,6 @@ Partial Public Class mFrmMT0556
 		' The dialog result starts as Yes and becomes No on any failing step. A run with nothing
 		' to apply stays Yes.
 		Me.DialogResult = System.Windows.Forms.DialogResult.Yes
-		Dim strMessage As String
 		If fncデータ削除処理実行() = True Then
 			If fnc差額データ取得処理() = True Then       
 				mdecRec_Cnt = gdtbMain.Rows.Count
@@ -1632,8 +1622,8 @@ Partial Public Class mFrmMT0556
                         ' Amounts are stored as absolute values, and the direction is carried only
                         ' by KUBN. Example: 10 in stock, old stocked value 3000, new price 250
                         ' gives 2500 - 3000 = -500, so UKEI 500 is written under KUBN 11.
-                        .decUKEI = CType(Math.Abs(CInt(dtrZaikoRow("UKEI_SAGAKU"))), Decimal)
-                        .decUKEIS = CType(Math.Abs(CInt(dtrZaikoRow("UKEIS_SAGAKU"))), Decimal)
+                        .decUKEI = Math.Abs(CInt(dtrZaikoRow("UKEI_SAGAKU")))
+                        .decUKEIS = Math.Abs(CInt(dtrZaikoRow("UKEIS_SAGAKU")))
 
                         If CInt(dtrZaikoRow("UKEI_SAGAKU")) > 0 Then
                             .intFRKUBN = CType(gdec格上, Integer)
