@@ -1208,7 +1208,7 @@ Partial Public Class mFrmMT0556
 			If .mblnChk_Cancel = False Then
 
 				Select Case e
-					Case 3
+					Case C_年月F
 
 					Case C_レポートF
 
