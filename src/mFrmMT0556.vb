@@ -1083,7 +1083,7 @@ Partial Public Class mFrmMT0556
 
 				If gintDate = 0 Then
 					Dim intNow_Time As Integer
-					intNow_Time = CType(Format(Now, "HHmmdd"), Integer)
+					intNow_Time = CType(Format(Now, "HHmmss"), Integer)
 					If intNow_Time >= 120000 Then
 						.txt日付From.Text = Format(dtmDate.AddDays(+1), "yyyy/MM/dd")
 					End If
