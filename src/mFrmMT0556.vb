@@ -480,13 +480,13 @@ Partial Public Class mFrmMT0556
     ''' </summary>
     Private Sub subCommand_処理()
         If gblnAutoRun = False Then
-            If gudtCommandData(1).mstrConnand = Nothing Then
+            If gudtCommandData(1).mstrCommand = Nothing Then
                 gblnAutoRun = False
             Else
-                mintdate = gudtCommandData(1).mstrConnand
-                mstrTenpoBara = gudtCommandData(2).mstrConnand
-                mintCd_S = gudtCommandData(3).mstrConnand
-                mintCd_E = gudtCommandData(4).mstrConnand
+                mintdate = gudtCommandData(1).mstrCommand
+                mstrTenpoBara = gudtCommandData(2).mstrCommand
+                mintCd_S = gudtCommandData(3).mstrCommand
+                mintCd_E = gudtCommandData(4).mstrCommand
 
                 gblnAutoRun = True
             End If
@@ -678,19 +678,19 @@ Partial Public Class mFrmMT0556
         For I = 0 To strData.GetUpperBound(0)
             Select Case I
                 Case 0
-                    gudtCommandData(I + 1).mstrConnand = strData(I)
+                    gudtCommandData(I + 1).mstrCommand = strData(I)
 
                 Case 1
-                    gudtCommandData(I + 1).mstrConnand = strData(I)
+                    gudtCommandData(I + 1).mstrCommand = strData(I)
 
                 Case 2
-                    gudtCommandData(I + 1).mstrConnand = strData(I)
+                    gudtCommandData(I + 1).mstrCommand = strData(I)
 
                 Case 3
-                    gudtCommandData(I + 1).mstrConnand = strData(I)
+                    gudtCommandData(I + 1).mstrCommand = strData(I)
 
                 Case 4
-                    gudtCommandData(I + 1).mstrConnand = strData(I)
+                    gudtCommandData(I + 1).mstrCommand = strData(I)
 
             End Select
         Next
@@ -1070,7 +1070,7 @@ Partial Public Class mFrmMT0556
 	Private Function fncAutoRun_Date_check() As Boolean
 		Dim intChk As Integer
 		With gFrmプリント範囲
-			Select Case gudtCommandData(1).mstrConnand
+			Select Case gudtCommandData(1).mstrCommand
 				Case "1", "2", "3"
 					intChk = 1
 				Case Else

@@ -174,7 +174,7 @@ Public Module modMT0556
     End Structure
 
     Public Structure udtCommandData
-        Public mstrConnand As String
+        Public mstrCommand As String
     End Structure
 
     ''' <summary>
