@@ -1936,24 +1936,24 @@ Partial Public Class mFrmMT0556
 		' The reader load defines the columns, so the table built by subMainDataTable_Set is
 		' replaced on every fetch.
 		gdtbMain = New DataTable()     
-		Dim cmdSHIIRE As New OracleCommand()
-		Dim drSHIIRE As OracleDataReader
+		Dim cmdSQL As New OracleCommand()
+		Dim drSQL As OracleDataReader
 
 		Try
-			With cmdSHIIRE
+			With cmdSQL
 				.CommandText = strSQL
 				.Connection = mcnnMate
 			End With
-			drSHIIRE = cmdSHIIRE.ExecuteReader()
-			If drSHIIRE.HasRows Then
+			drSQL = cmdSQL.ExecuteReader()
+			If drSQL.HasRows Then
 				gdtbMain.Clear()                           
-				gdtbMain.Load(drSHIIRE, LoadOption.PreserveChanges)
+				gdtbMain.Load(drSQL, LoadOption.PreserveChanges)
 				FncSQL_Read_Exec = True
 			Else
                 FncSQL_Read_Exec = True
 
 			End If
-			drSHIIRE.Close()
+			drSQL.Close()
 
 		Catch ex As System.Exception
 			MsgBox(ex.Message)
