@@ -69,8 +69,8 @@ Public Class Frmプリント範囲
         '項目のテキストボックス（使う項目は Load で表示）
         Dim I As Integer
         For I = 1 To 15
-            mtxtFrom(I) = subTxt_Create(I * 2 - 1)
-            mtxtTo(I) = subTxt_Create(I * 2)
+            mtxtFrom(I) = fncTxt_Create(I * 2 - 1)
+            mtxtTo(I) = fncTxt_Create(I * 2)
         Next
         txt店舗From = mtxtFrom(1)
         txt店舗To = mtxtTo(1)
@@ -91,7 +91,7 @@ Public Class Frmプリント範囲
         Me.Controls.Add(CntHP)
     End Sub
 
-    Private Function subTxt_Create(ByVal intNo As Integer) As NnsTextBox.NnsTextBox
+    Private Function fncTxt_Create(ByVal intNo As Integer) As NnsTextBox.NnsTextBox
         Dim txt As New NnsTextBox.NnsTextBox
         txt.Tag = intNo
         txt.Visible = False
