@@ -1,6 +1,6 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>One test a job, run as a user runs the program (or, job 5, as a calling program does).</summary>
+''' <summary>One test a job, run as a user runs the program (or, for a calling program, through the form's properties).</summary>
 Public Class JobTests
 
     Private Const C_DIALOG As String = "MT0556予約売価適用処理"
