@@ -90,8 +90,9 @@ Public Class clsIDOTZ
     ''' </summary>
     Public Function FncIdotz_KAKUDOUP_Insert_Syori() As Boolean
         Dim str列() As String = Split(C_列, ",")
+        Dim strSQL As String = "INSERT INTO IDOTZ (" & C_列 & ") VALUES (:" & Replace(C_列, ",", ",:") & ")"
         For intI As Integer = 1 To mintM_udt_Max
-            Dim cmd As OracleCommand = fncCommand("INSERT INTO IDOTZ (" & C_列 & ") VALUES (:" & Replace(C_列, ",", ",:") & ")")
+            Dim cmd As OracleCommand = fncCommand(strSQL)
             With mudtM(intI)
                 Dim objValue() As Object = {mudtKey.intKAISYA, mudtKey.intS_DATE, mudtKey.intKUBN, mudtKey.intTENPO, mudtKey.intDDATE, mudtKey.intDENP, mudtKey.intSEQ,
                     .intMKUBN, .intGYO, .intBGYO, .intSIIRE, .intBUMON, .intABUMON, .lngJAN, .intITAK, .intTAXKUBN, .decKOSU,
